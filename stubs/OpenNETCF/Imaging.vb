@@ -54,7 +54,7 @@ Namespace Drawing.Imaging
             For y As Integer = 0 To Height - 1
                 For x As Integer = 0 To Width - 1
                     Dim c As Color = source.GetPixel(x, y)
-                    Dim value As Integer = ((c.R >> 3) << 11) Or ((c.G >> 2) << 5) Or (c.B >> 3)
+                    Dim value As Integer = ((CInt(c.R) >> 3) << 11) Or ((CInt(c.G) >> 2) << 5) Or (CInt(c.B) >> 3)
                     Pixels(y * Stride + x * 2) = CByte(value And &HFF)
                     Pixels(y * Stride + x * 2 + 1) = CByte(value >> 8)
                 Next
@@ -76,6 +76,8 @@ Namespace Drawing.Imaging
             End If
             Using scaled As New Bitmap(CInt(width), CInt(height), PixelFormat.Format32bppArgb)
                 Using g As Graphics = Graphics.FromImage(scaled)
+                    g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+                    g.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
                     g.DrawImage(DirectCast(image, DecodedImage).Picture, 0, 0, CInt(width), CInt(height))
                 End Using
                 bitmap = New Rgb565Image(scaled)
