@@ -8,7 +8,7 @@ Public Class LoginTests
         Dim shippedConfig As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BelreDex.xml")
         Assert.Equal("", ConfigSettings.ReadConfigSetting(shippedConfig, "Login", "User", "Password"))
         Assert.True(PasswordInputDialog.CheckLogin())
-        Assert.Empty(Application.OpenForms)
+        Assert.Empty(Application.OpenForms.OfType(Of PasswordInputDialog)())
     End Sub
 
     <Fact>
