@@ -145,15 +145,16 @@ Public Class ImageUpdateWECSmart
     Private Function ExtractImageXmlFileFromImageArchive(ByVal imageFilePath As String, ByVal unpackDir As String) As Boolean
         Dim isSucessfullyExtracted As Boolean = False
         Try
-            Dim zip As ZipFile = ZipFile.Read(imageFilePath)
-            For Each e As ZipEntry In zip
-                ' Every entry is scanned, and an exception anywhere in the archive yields False
-                ' even after a match.
-                If e.FileName = ImageUpdateWECSmart.IMAGE_XML_FILENAME Then
-                    isSucessfullyExtracted = True
-                    e.Extract(unpackDir, ExtractExistingFileAction.OverwriteSilently)
-                End If
-            Next
+            Using zip As ZipFile = ZipFile.Read(imageFilePath)
+                For Each e As ZipEntry In zip
+                    ' Every entry is scanned, and an exception anywhere in the archive yields False
+                    ' even after a match.
+                    If e.FileName = ImageUpdateWECSmart.IMAGE_XML_FILENAME Then
+                        isSucessfullyExtracted = True
+                        e.Extract(unpackDir, ExtractExistingFileAction.OverwriteSilently)
+                    End If
+                Next
+            End Using
 
         Catch ex As Exception
             isSucessfullyExtracted = False
@@ -263,18 +264,21 @@ Public Class ImageUpdateWECSmart
                 Dim pathSource As String
                 Dim pathDirectory As String
 
-                ' Write copied Files to Packages Partition
-                For Each element In parameterList
-                    pathSource = tempUnpackDir & "\" & element
-                    ' Each file keeps its relative name under \Packages and overwrites any
-                    ' existing file. Subdirectories in the name must already exist there, or
-                    ' File.Copy throws.
-                    pathDirectory = "\Packages\" & element
+                Try
+                    ' Write copied Files to Packages Partition
+                    For Each element In parameterList
+                        pathSource = tempUnpackDir & "\" & element
+                        ' Each file keeps its relative name under \Packages and overwrites any
+                        ' existing file. Subdirectories in the name must already exist there, or
+                        ' File.Copy throws.
+                        pathDirectory = "\Packages\" & element
 
-                    File.Copy(pathSource, pathDirectory, True)
-                Next
-                ' Unmount Packages Partition
-                fnUnMountPackagePartition()
+                        File.Copy(pathSource, pathDirectory, True)
+                    Next
+                Finally
+                    ' Unmount Packages Partition, also after a failed copy
+                    fnUnMountPackagePartition()
+                End Try
             End If
 
 

@@ -95,6 +95,9 @@ Public Class OnScreenKeyboardCF
                         kb.Skin = "StrictLayouts"
                     End If
                 Catch ex As Exception
+                    ' Without a keyboard the system input panel serves instead, also while the
+                    ' message takes the focus.
+                    If kb Is Nothing Then useRescoKb = False
                     MessageBox.Show(ex.Message, "error 1100", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 End Try
 
@@ -103,7 +106,7 @@ Public Class OnScreenKeyboardCF
                 Dim kbHeight As Double = height / 2
                 Dim x As Integer = 0
                 Dim y As Double = height - kbHeight
-                kb.Bounds = New Rectangle(x, CInt(y), kbWidth, CInt(kbHeight))
+                If kb IsNot Nothing Then kb.Bounds = New Rectangle(x, CInt(y), kbWidth, CInt(kbHeight))
             End If
         End If
 

@@ -56,7 +56,7 @@ Public Class PasswordInputDialog
             Me.btnCancel.Font = fontB
         End If
 
-        'Center
+        'Center in the upper half, which the on-screen keyboard leaves free
         Me.Location = New Point((Screen.PrimaryScreen.WorkingArea.Width / 2) - (Me.Width / 2), ((Screen.PrimaryScreen.WorkingArea.Height / 2) - Me.Height) / 2)
     End Sub
 

@@ -110,8 +110,8 @@ Friend Module Processes
         ' start the "Explorer" process without having a shell in between:
 
         Dim explorerRunning As Boolean = False
-        ' Returns False only when an explorer.exe is already running, so a second shell is not
-        ' started from here.
+        ' Returns False when an explorer.exe is already running, so a second shell is not
+        ' started from here, or when it could not be started.
         explorerRunning = IsProcessRunning("explorer")
 
         If (explorerRunning) Then
@@ -121,9 +121,11 @@ Friend Module Processes
         Try
             Dim programPath As String = "explorer.exe"
             Dim pid As Integer = 0
-            ' A failed start is not reported: StartProcessWithoutShell returns Nothing on
-            ' error and this method still returns True.
+            ' StartProcessWithoutShell returns Nothing on error; the started Process is closed
+            ' here, which leaves explorer running.
             Dim proc As Process = StartProcessWithoutShell(programPath, pid)
+            If proc Is Nothing Then Return False
+            proc.Close()
         Catch ex As Exception
         End Try
         Return True

@@ -4,6 +4,9 @@ Imports Ionic.Zip
 Public Class ImageUpdateTests
     Private ReadOnly update As New ImageUpdateWECSmart(New DeviceInfoTpinfo())
 
+    Private Declare Auto Function fnMountPackagePartition Lib "StorageMgrWrapper.dll" () As Integer
+    Private Declare Auto Function fnUnMountPackagePartition Lib "StorageMgrWrapper.dll" () As Integer
+
     ''' <summary>A .wec archive of image.xml with the given settings and the given entries.</summary>
     Private Shared Function MakeImage(ByVal settings As String, ParamArray entryNames As String()) As String
         Dim imageFile As String = Path.GetTempFileName() & ".wec"
@@ -51,7 +54,7 @@ Public Class ImageUpdateTests
     End Sub
 
     <Fact>
-    Public Sub UpdateImage_RefusesAnEntryOutsideTheTempDirectoryAndRestartsTheUploadServer()
+    Public Sub UpdateImage_FailsOnABadEntryOrAMissingInstallFile()
         Servers.StartUploadServer()
         Threading.Thread.Sleep(300)
         Dim errorMsg As String = Nothing
@@ -62,6 +65,12 @@ Public Class ImageUpdateTests
         Threading.Thread.Sleep(300)
         Assert.True(Servers.IsUploadServerRunning())
         Servers.StopUploadServer()
+
+        ' The failed copy leaves the Packages partition unmounted, so it mounts again.
+        Assert.False(update.UpdateImage(MakeImage("<install value=""missing.cab""/>"), New ImageUpdate.Progress(New ProgressBar()), errorMsg))
+        Assert.StartsWith("while updating packages partition: ", errorMsg)
+        Assert.Equal(0, fnMountPackagePartition())
+        fnUnMountPackagePartition()
     End Sub
 
 End Class
