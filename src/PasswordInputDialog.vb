@@ -106,7 +106,7 @@ Public Class PasswordInputDialog
 
     Private Sub OnKeyDownHandler(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbInput.KeyDown
         'do validation of the given text here
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             onOk()
         End If
     End Sub
