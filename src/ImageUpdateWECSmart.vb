@@ -29,14 +29,10 @@ Public Class ImageUpdateWECSmart
     End Function
 
     Public Overrides Function ReadImageInfo(ByVal imageFilePath As String, ByRef imageInfo As ImageUpdate.ImageInfo) As Boolean
-        Dim isValid As Boolean = False
-        isValid = ReadWECImageInfo(imageFilePath, imageInfo)
-        Return isValid
+        Return ReadWECImageInfo(imageFilePath, imageInfo)
     End Function
     Public Overrides Function UpdateImage(ByVal imageFilePath As String, ByRef progress As ImageUpdate.Progress, ByRef errorMsg As String) As Boolean
-        Dim isSuccess As Boolean = False
-        isSuccess = UpdateWECImage(imageFilePath, progress, errorMsg)
-        Return isSuccess
+        Return UpdateWECImage(imageFilePath, progress, errorMsg)
     End Function
     Public Overrides Function GetUpdateFinishedMessage() As String
         Return Environment.NewLine & "Restart required." & Environment.NewLine & Environment.NewLine & "In order to complete the update of your device it needs to be restarted."
@@ -75,7 +71,7 @@ Public Class ImageUpdateWECSmart
 
             Using fs As FileStream = File.OpenRead(xmlFilepath)
                 sXML.SetLength(fs.Length)
-                fs.Read(sXML.GetBuffer(), 0, CInt(Fix(fs.Length)))
+                fs.Read(sXML.GetBuffer(), 0, CInt(fs.Length))
                 fs.Close()
             End Using
 
@@ -207,7 +203,7 @@ Public Class ImageUpdateWECSmart
             Dim sXML As New MemoryStream
             Using fs As FileStream = File.OpenRead(imageXmlFilePath)
                 sXML.SetLength(fs.Length)
-                fs.Read(sXML.GetBuffer(), 0, CInt(Fix(fs.Length)))
+                fs.Read(sXML.GetBuffer(), 0, CInt(fs.Length))
                 fs.Close()
                 fs.Dispose()
             End Using

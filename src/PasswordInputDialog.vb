@@ -112,8 +112,6 @@ Public Class PasswordInputDialog
     End Sub
 
     Private Sub PwdTextBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbInput.Click
-        Dim textbox As TouchTextBox
-        textbox = TryCast(sender, TouchTextBox)
         tbInput.SelectAll()
     End Sub
 
